@@ -28,7 +28,7 @@ Public NotInheritable Class LogConfigurator
     End If
     log4net.Config.XmlConfigurator.Configure()
 
-    'These loggers should not spam with EveryYear logs, only important message
+    'These loggers should not spam with Debug or Info logs, only important messages
     SetLevel("NHibernate", Level.Warn)
 
     SetLevel("NHibernate.Cache.ReadWriteCache", Level.Error)
