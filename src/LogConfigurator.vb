@@ -58,9 +58,8 @@ Public NotInheritable Class LogConfigurator
   End Sub
 
   Friend Shared Function GetLogFilePath(name As String) As String
-    Dim ap As FileAppender = GetAppender(Of FileAppender)(name)
     ' Returns Nothing when no root appender of that name exists.
-    Return ap?.File
+    Return GetAppender(Of FileAppender)(name)?.File
   End Function
 
   Friend Shared Sub SetLockingModel(name As String)
@@ -92,7 +91,6 @@ Public NotInheritable Class LogConfigurator
   End Sub
 
   Private Shared Sub SetLevel(log As log4net.ILog, level As Level)
-    Dim l = CType(log.Logger, log4net.Repository.Hierarchy.Logger)
-    l.Level = level
+    CType(log.Logger, log4net.Repository.Hierarchy.Logger).Level = level
   End Sub
 End Class
