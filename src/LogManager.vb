@@ -34,24 +34,24 @@ Public NotInheritable Class LogManager
   Public Shared Function GetLogger(ByVal name As String) As ILog
     ' GetCallingAssembly is called in each public overload because inside the private helper it
     ' would return this library's assembly.
-    Return GetLogger(System.Reflection.Assembly.GetCallingAssembly(), name)
+    Return GetLogger(Assembly.GetCallingAssembly(), name)
   End Function
 
   Public Shared Function GetLogger(ByVal obj As Object) As ILog
     ' Uses the runtime type, so a derived instance logs under its own type name; passing Nothing
     ' throws.
-    Return GetLogger(System.Reflection.Assembly.GetCallingAssembly(), obj.GetType().FullName)
+    Return GetLogger(Assembly.GetCallingAssembly(), obj.GetType().FullName)
   End Function
 
   Public Shared Function GetLogger(ByVal type As Type) As ILog
-    Return GetLogger(System.Reflection.Assembly.GetCallingAssembly(), type.FullName)
+    Return GetLogger(Assembly.GetCallingAssembly(), type.FullName)
   End Function
 
   Public Shared Function GetLogger(Of T)() As ILog
-    Return GetLogger(System.Reflection.Assembly.GetCallingAssembly(), GetType(T).FullName)
+    Return GetLogger(Assembly.GetCallingAssembly(), GetType(T).FullName)
   End Function
 
-  Private Shared Function GetLogger(ByVal assembly As System.Reflection.Assembly, ByVal name As String) As Logger
+  Private Shared Function GetLogger(ByVal assembly As Assembly, ByVal name As String) As Logger
     Return New Logger(log4net.LogManager.GetLogger(assembly, name))
   End Function
 End Class
